@@ -1,0 +1,74 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class DialogTests
+
+    Private Function NewDialog(Optional ByVal stSchema As String = "CRMIA") As Dia_顧客検索
+        Dim dlg As New Dia_顧客検索
+        dlg.ConnectionString = ConnectionString(stSchema)
+        dlg.AppTitle = "テスト"
+        If stSchema = "PETAT" Then dlg.AppTYPE = Dia_顧客検索.EN_AppType.PETAT
+        Return dlg
+    End Function
+
+    Private Function Tabs(ByVal dlg As Form) As String
+        Return String.Join("|", Find(Of TabControl)(dlg, "TabControl1").TabPages.Cast(Of TabPage).Select(Function(tp) tp.Text))
+    End Function
+
+    <Fact>
+    Public Sub OpensWithMessageTabsAndList()
+        Dim stSeen As String = ""
+        Open(NewDialog(), Sub(dlg) stSeen = Find(Of Label)(dlg, "lbl_Message").Text & "/" & Tabs(dlg) & "/" & Find(Of Label)(dlg, "lbl_登録件数").Text & "/" & Column(dlg, 1))
+        Assert.Equal("顧客を選択して、【選択(F1)】ボタンをクリックしてください/全て|ｱ行|ｲ行|ｻ行|ﾊ行|ﾋ行|ﾔ行/登録件数　  6　件/阿部|浜田花子|馬場一郎|朴次郎|平田|山田太郎", stSeen)
+    End Sub
+
+    <Fact>
+    Public Sub RefusesToOpenWithoutConnectionString()
+        Dim lstMessage As New List(Of String)
+        Dim dlg As New Dia_顧客検索
+        Using CatchMessageBoxes(lstMessage)
+            dlg.ShowDialog()
+        End Using
+        Assert.Single(lstMessage)
+        Assert.StartsWith("ConnectionStringが設定されていません|", lstMessage(0))
+        Assert.False(dlg.確定)
+    End Sub
+
+    <Theory>
+    <InlineData(Dia_顧客検索.en有効.en有効のみ, "7|2|3|4|8|1", "|||||1980年01月15日")>
+    <InlineData(Dia_顧客検索.en有効.en無効のみ, "5", "")>
+    <InlineData(Dia_顧客検索.en有効.en全て, "7|5|2|3|4|8|1", "||||||1980年01月15日")>
+    Public Sub ListsByActiveFlagByKanaWithoutDeletedRows(ByVal 有効区分 As Dia_顧客検索.en有効, ByVal stCodes As String, ByVal stBirthDates As String)
+        Dim dlg As Dia_顧客検索 = NewDialog()
+        Dim stSeen As String = ""
+        dlg.有効区分 = 有効区分
+        Open(dlg, Sub() stSeen = Column(dlg, 0) & "/" & Column(dlg, 3) & "/" & Find(Of Label)(dlg, "lbl_登録件数").Text)
+        Assert.Equal(stCodes & "/" & stBirthDates & "/" & String.Format("登録件数　{0,3}　件", stCodes.Split("|"c).Length), stSeen)
+    End Sub
+
+    <Theory>
+    <InlineData("CRMIA")>
+    <InlineData("PETAT")>
+    Public Sub KanaTabsFromDataFilterTheList(ByVal stSchema As String)
+        Dim stSeen As String = ""
+        Open(NewDialog(stSchema), Sub(dlg)
+                                      ClickTab(dlg, "ﾊ行")
+                                      stSeen = Tabs(dlg) & "/" & Column(dlg, 0) & "/" & Column(dlg, 1) & "/" & Column(dlg, 2)
+                                      ClickTab(dlg, "全て")
+                                      stSeen &= "/" & Column(dlg, 0)
+                                  End Sub)
+        Assert.Equal("全て|ｱ行|ｲ行|ｻ行|ﾊ行|ﾋ行|ﾔ行/2|3|4/浜田花子|馬場一郎|朴次郎/ﾊﾏﾀﾞﾊﾅｺ|ﾊﾞﾊﾞｲﾁﾛｳ|ﾊﾟｸｼﾞﾛｳ/7|2|3|4|8|1", stSeen)
+    End Sub
+
+    <Fact>
+    Public Sub KanaRowTabsListTheWholeRowWithVoicedMarks()
+        Dim dlg As Dia_顧客検索 = NewDialog()
+        Dim stSeen As String = ""
+        dlg.TabMode = 1
+        Open(dlg, Sub()
+                      ClickTab(dlg, "ﾊ行")
+                      stSeen = Tabs(dlg) & "/" & Column(dlg, 0)
+                  End Sub)
+        Assert.Equal("全て|ｱ行|ｶ行|ｻ行|ﾀ行|ﾅ行|ﾊ行|ﾏ行|ﾔ行|ﾗ行|ﾜ行/2|3|4|8", stSeen)
+    End Sub
+
+End Class
