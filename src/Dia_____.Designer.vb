@@ -267,6 +267,7 @@ Partial Class Dia_顧客検索
         Me.Controls.Add(Me.Panel1)
         Me.Controls.Add(Me.lbl_Message)
         Me.Controls.Add(Me.dgv_一覧)
+        Me.KeyPreview = True
         Me.Name = "Dia_顧客検索"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "顧客検索"

@@ -272,10 +272,10 @@ Public Class Dia_顧客検索
             stList(1) = sqlRdr.Item("顧客名").ToString()                                            ' 顧客名
             stList(2) = sqlRdr.Item("KANA").ToString()                                           ' カナ氏名
             ' The birth date is formatted as a number, so a value such as 19800115 becomes
-            ' "1980/01/15" and then "1980年01月15日". Anything that does not form a valid date shows
-            ' blank.
-            If IsDate(Format(sqlRdr.Item("生年月日").ToString, "0000/00/00")) Then   ' 生年月日
-                stList(3) = Format(Format(sqlRdr.Item("生年月日").ToString, "0000/00/00"), "yyyy年MM月dd日")
+            ' "1980/01/15" and then, as a date, "1980年01月15日". Anything that does not form a valid
+            ' date shows blank.
+            If IsDate(Format(Val(sqlRdr.Item("生年月日").ToString), "0000/00/00")) Then   ' 生年月日
+                stList(3) = Format(CDate(Format(Val(sqlRdr.Item("生年月日").ToString), "0000/00/00")), "yyyy年MM月dd日")
             Else
                 stList(3) = ""
             End If

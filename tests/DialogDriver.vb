@@ -65,6 +65,7 @@ Friend Module DialogDriver
     ' 左ボタンのクリック（intClicks = 2 でダブルクリック）を、コントロール上の位置 pt に送ります。
     Sub ClickAt(ByVal ctl As Control, ByVal pt As Drawing.Point, Optional ByVal intClicks As Integer = 1)
         Dim lParam As New IntPtr(pt.Y << 16 Or pt.X)
+        Cursor.Position = ctl.PointToScreen(pt)
         For iLoop As Integer = 1 To intClicks
             ctl.WindowTarget.OnMessage(Message.Create(ctl.Handle, If(iLoop = 1, &H201, &H203), New IntPtr(1), lParam))
             ctl.WindowTarget.OnMessage(Message.Create(ctl.Handle, &H202, IntPtr.Zero, lParam))

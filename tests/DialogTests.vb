@@ -71,4 +71,57 @@ Public Class DialogTests
         Assert.Equal("全て|ｱ行|ｶ行|ｻ行|ﾀ行|ﾅ行|ﾊ行|ﾏ行|ﾔ行|ﾗ行|ﾜ行/2|3|4|8", stSeen)
     End Sub
 
+    <Theory>
+    <InlineData("選択")>
+    <InlineData("F1")>
+    <InlineData("Enter")>
+    <InlineData("ダブルクリック")>
+    Public Sub ChoosesTheCurrentRow(ByVal stWay As String)
+        Dim dlg As Dia_顧客検索 = NewDialog()
+        Dim blnClosed As Boolean = Open(dlg, Sub()
+                                                 Dim grid As DataGridView = Find(Of DataGridView)(dlg, "dgv_一覧")
+                                                 grid.CurrentCell = grid(0, 1)
+                                                 Select Case stWay
+                                                     Case "選択"
+                                                         Find(Of Button)(dlg, "btn_選択").PerformClick()
+                                                     Case "ダブルクリック"
+                                                         ClickAt(grid, grid.GetCellDisplayRectangle(1, 1, False).Location + New Drawing.Size(5, 5), 2)
+                                                     Case Else
+                                                         PressKey(grid, If(stWay = "F1", Keys.F1, Keys.Enter))
+                                                 End Select
+                                             End Sub)
+        Assert.Equal("True/True/2/浜田花子", String.Join("/", blnClosed, dlg.確定, dlg.顧客CD, dlg.顧客名))
+    End Sub
+
+    <Fact>
+    Public Sub WarnsAndStaysWhenChoosingFromAnEmptyList()
+        Dim lstMessage As New List(Of String)
+        Dim dlg As Dia_顧客検索 = NewDialog()
+        Dim blnClosed As Boolean = Open(dlg, Sub()
+                                                 ClickTab(dlg, "ｲ行")
+                                                 Using CatchMessageBoxes(lstMessage)
+                                                     Find(Of Button)(dlg, "btn_選択").PerformClick()
+                                                 End Using
+                                             End Sub)
+        Assert.False(blnClosed)
+        Assert.Equal({"有効な行が選択されていません。|確認 - テスト"}, lstMessage)
+        Assert.False(dlg.確定)
+    End Sub
+
+    <Theory>
+    <InlineData(Keys.None)>
+    <InlineData(Keys.F12)>
+    <InlineData(Keys.Escape)>
+    Public Sub ClosesWithNothingChosen(ByVal key As Keys)
+        Dim dlg As Dia_顧客検索 = NewDialog()
+        Dim blnClosed As Boolean = Open(dlg, Sub()
+                                                 If key = Keys.None Then
+                                                     Find(Of Button)(dlg, "btn_閉じる").PerformClick()
+                                                 Else
+                                                     PressKey(Find(Of DataGridView)(dlg, "dgv_一覧"), key)
+                                                 End If
+                                             End Sub)
+        Assert.Equal("True/False/0/", String.Join("/", blnClosed, dlg.確定, dlg.顧客CD, dlg.顧客名))
+    End Sub
+
 End Class
