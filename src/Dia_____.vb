@@ -3,9 +3,9 @@ Public Class Dia_顧客検索
     ' -----------------------------------------------------------
     ' Win32APIの宣言
     ' -----------------------------------------------------------
-    Public Declare Function WritePrivateProfileString Lib "KERNEL32.DLL" Alias "WritePrivateProfileString" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
-    Public Declare Auto Function GetPrivateProfileString Lib "KERNEL32.DLL" Alias "GetPrivateProfileString" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As System.Text.StringBuilder, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
-    Public Declare Auto Function GetPrivateProfileInt Lib "KERNEL32.DLL" Alias "GetPrivateProfileInt" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal nDefault As Integer, ByVal lpFileName As String) As Integer
+    Public Declare Function WritePrivateProfileString Lib "KERNEL32.DLL" Alias "WritePrivateProfileString" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpAppName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpString As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As Integer
+    Public Declare Auto Function GetPrivateProfileString Lib "KERNEL32.DLL" Alias "GetPrivateProfileString" (<MarshalAs(UnmanagedType.LPTStr)> ByVal lpAppName As String, <MarshalAs(UnmanagedType.LPTStr)> ByVal lpKeyName As String, <MarshalAs(UnmanagedType.LPTStr)> ByVal lpDefault As String, ByVal lpReturnedString As System.Text.StringBuilder, ByVal nSize As Integer, <MarshalAs(UnmanagedType.LPTStr)> ByVal lpFileName As String) As Integer
+    Public Declare Auto Function GetPrivateProfileInt Lib "KERNEL32.DLL" Alias "GetPrivateProfileInt" (<MarshalAs(UnmanagedType.LPTStr)> ByVal lpAppName As String, <MarshalAs(UnmanagedType.LPTStr)> ByVal lpKeyName As String, ByVal nDefault As Integer, <MarshalAs(UnmanagedType.LPTStr)> ByVal lpFileName As String) As Integer
 
 #Region "Structure"
     ' このフォームで利用する変数などの構造体です。
@@ -348,13 +348,27 @@ Public Class Dia_顧客検索
                 m_Local.str顧客名 = ""
                 Me.Close()
 
-            Case "btn_新規登録"
+            Case "btn_新規登録", "btn_編集"
                 Dim stIniPath As String = System.Windows.Forms.Application.StartupPath
+                Dim st顧客CD As String = ""
+                Dim st顧客名 As String = ""
 
-                ' The keys are reset before launch so values left from an earlier run are never
-                ' read back. 検索STS stays 1 unless the registration program writes 0.
-                WritePrivateProfileString("CRM9210", "検索顧客CD", "", stIniPath & "\process.ini")
-                WritePrivateProfileString("CRM9210", "検索顧客名", "", stIniPath & "\process.ini")
+                ' 編集は選択行の顧客を渡して、"02" で起動する
+                If sender.name = "btn_編集" Then
+                    If dgv_一覧.RowCount = 0 Then
+                        MessageBox.Show("有効な行が選択されていません。", "確認 - " & m_Local.strAppTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        Exit Sub
+                    End If
+                    intIDX = dgv_一覧.CurrentCell.RowIndex
+                    st顧客CD = dgv_一覧(0, intIDX).Value
+                    st顧客名 = dgv_一覧(1, intIDX).Value
+                End If
+
+                ' The keys are reset before launch (for an edit, to the selected row) so values left
+                ' from an earlier run are never read back. 検索STS stays 1 unless the registration
+                ' program writes 0.
+                WritePrivateProfileString("CRM9210", "検索顧客CD", st顧客CD, stIniPath & "\process.ini")
+                WritePrivateProfileString("CRM9210", "検索顧客名", st顧客名, stIniPath & "\process.ini")
                 WritePrivateProfileString("CRM9210", "検索STS", "1", stIniPath & "\process.ini")
 
                 'CRM9210起動
@@ -363,7 +377,7 @@ Public Class Dia_顧客検索
                     'プロセスにプロパティをセットする
                     .StartInfo.FileName = "CRM9210_カウンセリング登録.exe"
 
-                    .StartInfo.Arguments = "01"
+                    .StartInfo.Arguments = If(st顧客CD = "", "01", "02")
 
                     '起動終了を監視する
                     .EnableRaisingEvents = True
@@ -382,10 +396,10 @@ Public Class Dia_顧客検索
                         m_Local.lng顧客CD = GetPrivateProfileInt("CRM9210", "検索顧客CD", 0, stIniPath & "\process.ini")
                         m_Local.bln確定 = True
 
-                        Dim s As New System.Text.StringBuilder
+                        Dim s As New System.Text.StringBuilder(256)
 
-                        ' A new StringBuilder has capacity 16, so at most 15 characters of the
-                        ' name are read.
+                        ' The buffer holds 256, so up to 255 characters of the name are read
+                        ' (255 bytes of UTF-8 under Mono).
                         GetPrivateProfileString("CRM9210", "検索顧客名", "", s, s.Capacity, stIniPath & "\process.ini")
                         m_Local.str顧客名 = s.ToString()
 
@@ -394,8 +408,6 @@ Public Class Dia_顧客検索
                     End If
 
                 End With
-
-            Case "btn_編集"
 
         End Select
 

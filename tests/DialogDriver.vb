@@ -92,4 +92,38 @@ Friend Module DialogDriver
         Return timer
     End Function
 
+    ' 使用例のプログラムを呼び出し側として起動し、画面に出たダイアログで利用者と同じくキーを押します（xdotool）。
+    ' CRM9210 のスタンドインには環境変数で顧客を渡します。キーの後も開いていれば次のキーを押し、
+    ' 押したキーとプログラムが表示した結果を返します。
+    Function RunExample(ByVal st顧客CD As String, ByVal st顧客名 As String, ByVal stArgs As String, ByVal ParamArray stKeys() As String) As String
+        Dim info As New ProcessStartInfo("mono", "PelnotraDialogExample.exe ""ConnectionString=" & ConnectionString("CRMIA") & """ " & stArgs) With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory}
+        info.EnvironmentVariables("CRM9210_CD") = st顧客CD
+        info.EnvironmentVariables("CRM9210_NAME") = st顧客名
+        ' Mono は Load の中で閉じたフォームの窓を画面に残すので、起動前からある窓と見分ける
+        Dim stOld() As String = Xdotool("search --onlyvisible --maxdepth 1 --name .")
+        Dim stPressed As String = ""
+        Using proc As Process = Process.Start(info)
+            For Each stKey As String In stKeys
+                Dim stNew() As String = {}
+                For iLoop As Integer = 1 To 100
+                    stNew = Xdotool("search --onlyvisible --maxdepth 1 --name .").Except(stOld).ToArray()
+                    If stNew.Length > 0 Then Exit For
+                    Thread.Sleep(200)
+                Next
+                Xdotool("windowfocus " & stNew.FirstOrDefault() & " sleep 0.5 key " & stKey)
+                stPressed &= stKey & " "
+                If proc.WaitForExit(3000) Then Exit For
+            Next
+            If Not proc.WaitForExit(10000) Then proc.Kill()
+            Return stPressed & proc.StandardOutput.ReadToEnd().Trim()
+        End Using
+    End Function
+
+    Private Function Xdotool(ByVal stArgs As String) As String()
+        Using proc As Process = Process.Start(New ProcessStartInfo("xdotool", stArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Return proc.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        End Using
+    End Function
+
 End Module

@@ -124,4 +124,16 @@ Public Class DialogTests
         Assert.Equal("True/False/0/", String.Join("/", blnClosed, dlg.確定, dlg.顧客CD, dlg.顧客名))
     End Sub
 
+    <Theory>
+    <InlineData("新しいお客様の名前はとても長い名前です", "F2 確定=True 顧客CD=9 顧客名=新しいお客様の名前はとても長い名前です")>
+    <InlineData("", "F2 Escape 確定=False 顧客CD=0 顧客名=")>
+    Public Sub RegistersANewCustomerThroughCRM9210(ByVal st顧客名 As String, ByVal stExpected As String)
+        Assert.Equal(stExpected, RunExample("9", st顧客名, "新規登録=True", "F2", "Escape"))
+    End Sub
+
+    <Fact>
+    Public Sub EditsTheSelectedCustomerThroughCRM9210()
+        Assert.Equal("F3 確定=True 顧客CD=7 顧客名=阿部（編集後）", RunExample("", "阿部（編集後）", "編集=True", "F3", "Escape"))
+    End Sub
+
 End Class

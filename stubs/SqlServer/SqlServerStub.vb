@@ -7,15 +7,14 @@
 ' -----------------------------------------------------------
 Public Module SqlServerStub
 
-    Private m_strConnectionString As String
     ' 照合順序（SQL_Latin1_General_CP1_CI_AS）。列はすべて NVARCHAR で返すので文字コードには使われません。
     Private ReadOnly m_bytCollation() As Byte = {&H9, &H4, &HD0, &H0, &H34}
 
     Sub Main(ByVal args() As String)
-        m_strConnectionString = "Data Source=" & args(1)
+        Dim stConnectionString As String = "Data Source=" & args(1)
 
         ' 起動時の .sql（スキーマ、データ）を実行
-        Using sqlCon As New SqliteConnection(m_strConnectionString)
+        Using sqlCon As New SqliteConnection(stConnectionString)
             sqlCon.Open()
             For iLoop As Integer = 2 To args.Length - 1
                 Using sqlCmd As New SqliteCommand(File.ReadAllText(args(iLoop)), sqlCon)
@@ -29,15 +28,15 @@ Public Module SqlServerStub
         Console.WriteLine("SqlServerStub: 127.0.0.1," & args(0))
         Do
             Dim client As TcpClient = listener.AcceptTcpClient()
-            Dim th As New Thread(Sub() Serve(client))
+            Dim th As New Thread(Sub() Serve(client, stConnectionString))
             th.IsBackground = True
             th.Start()
         Loop
     End Sub
 
     ' 1つの接続を処理します。
-    Private Sub Serve(ByVal client As TcpClient)
-        Using stream As NetworkStream = client.GetStream(), sqlCon As New SqliteConnection(m_strConnectionString)
+    Private Sub Serve(ByVal client As TcpClient, ByVal stConnectionString As String)
+        Using stream As NetworkStream = client.GetStream(), sqlCon As New SqliteConnection(stConnectionString)
             sqlCon.Open()
             Do
                 Dim intType As Integer
