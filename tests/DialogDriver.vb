@@ -32,18 +32,25 @@ Friend Module DialogDriver
 
     ' 呼び出し側と同じく ShowDialog で開き、表示されたら操作 act を行います。
     ' 操作の後もダイアログが開いていればテストが閉じます。ダイアログが自分で閉じたときは True を返します。
+    ' 操作中の例外は、Mono の例外ダイアログで止まらないように、閉じてから投げ直します。
     Function Open(ByVal dlg As Dia_顧客検索, ByVal act As Action(Of Dia_顧客検索)) As Boolean
         Dim blnClosed As Boolean = False
+        Dim exAct As Exception = Nothing
         AddHandler dlg.Shown, Sub() dlg.BeginInvoke(New MethodInvoker(
             Sub()
                 AddHandler dlg.FormClosing, Sub() blnClosed = True
-                act(dlg)
+                Try
+                    act(dlg)
+                Catch ex As Exception
+                    exAct = ex
+                End Try
                 If Not blnClosed Then
                     dlg.Close()
                     blnClosed = False
                 End If
             End Sub))
         dlg.ShowDialog()
+        If exAct IsNot Nothing Then Throw New Exception("操作中の例外", exAct)
         Return blnClosed
     End Function
 

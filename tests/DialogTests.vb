@@ -93,14 +93,17 @@ Public Class DialogTests
         Assert.Equal("True/True/2/浜田花子", String.Join("/", blnClosed, dlg.確定, dlg.顧客CD, dlg.顧客名))
     End Sub
 
-    <Fact>
-    Public Sub WarnsAndStaysWhenChoosingFromAnEmptyList()
+    <Theory>
+    <InlineData("btn_選択")>
+    <InlineData("btn_編集")>
+    Public Sub WarnsAndStaysWhenChoosingFromAnEmptyList(ByVal stButton As String)
         Dim lstMessage As New List(Of String)
         Dim dlg As Dia_顧客検索 = NewDialog()
+        dlg.編集 = True
         Dim blnClosed As Boolean = Open(dlg, Sub()
                                                  ClickTab(dlg, "ｲ行")
                                                  Using CatchMessageBoxes(lstMessage)
-                                                     Find(Of Button)(dlg, "btn_選択").PerformClick()
+                                                     Find(Of Button)(dlg, stButton).PerformClick()
                                                  End Using
                                              End Sub)
         Assert.False(blnClosed)
