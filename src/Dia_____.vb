@@ -407,6 +407,9 @@ Public Class Dia_顧客検索
 
                     End If
 
+                    'プロセスを解放する
+                    .Dispose()
+
                 End With
 
         End Select
