@@ -110,7 +110,7 @@ Public Class Dia_顧客検索
 #Region "Methods"
 
     Private Sub Init_Form()
-        Dim sabCommand As System.Data.SqlClient.SqlCommand
+        Dim sqlCmd As System.Data.SqlClient.SqlCommand
         Dim sqlCon As System.Data.SqlClient.SqlConnection
         Dim sqlRdr As System.Data.SqlClient.SqlDataReader
         Dim stSQL As String = ""
@@ -152,9 +152,9 @@ Public Class Dia_顧客検索
                 stSQL += " カナ"
             End If
             sqlCon = New System.Data.SqlClient.SqlConnection(m_Local.strConnectionString)
-            sabCommand = New System.Data.SqlClient.SqlCommand(stSQL, sqlCon)
+            sqlCmd = New System.Data.SqlClient.SqlCommand(stSQL, sqlCon)
             sqlCon.Open()
-            sqlRdr = sabCommand.ExecuteReader()
+            sqlRdr = sqlCmd.ExecuteReader()
             While sqlRdr.Read()
                 Dim tp As New TabPage
                 ' The tab text is the initial plus "行". TabControl1_Click takes back only its
@@ -164,8 +164,8 @@ Public Class Dia_顧客検索
                 TabControl1.TabStop = False
             End While
             sqlRdr.Close()
-            sabCommand.Dispose()
-            sabCommand = Nothing
+            sqlCmd.Dispose()
+            sqlCmd = Nothing
             sqlCon.Close()
             sqlCon = Nothing
         Else
@@ -187,7 +187,7 @@ Public Class Dia_顧客検索
     End Sub
 
     Private Sub Set_List(ByVal strKANA As String)
-        Dim sabCommand As System.Data.SqlClient.SqlCommand
+        Dim sqlCmd As System.Data.SqlClient.SqlCommand
         Dim sqlCon As System.Data.SqlClient.SqlConnection
         Dim sqlRdr As System.Data.SqlClient.SqlDataReader
         Dim stSQL As String = ""
@@ -256,12 +256,12 @@ Public Class Dia_顧客検索
         ' 一覧表示用データ取得
         sqlCon = New System.Data.SqlClient.SqlConnection(m_Local.strConnectionString)
         sqlCon.Open()
-        sabCommand = New System.Data.SqlClient.SqlCommand(stSQL, sqlCon)
+        sqlCmd = New System.Data.SqlClient.SqlCommand(stSQL, sqlCon)
         For iParam As Integer = 0 To lstKANA.Count - 1
-            sabCommand.Parameters.AddWithValue("@KANA" & iParam, lstKANA(iParam))
+            sqlCmd.Parameters.AddWithValue("@KANA" & iParam, lstKANA(iParam))
         Next
-        sqlRdr = sabCommand.ExecuteReader()
-        sabCommand.Dispose()
+        sqlRdr = sqlCmd.ExecuteReader()
+        sqlCmd.Dispose()
 
         ' 一覧クリア
         dgv_一覧.Rows.Clear()
