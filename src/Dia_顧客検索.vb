@@ -295,7 +295,7 @@ Public Class Dia_顧客検索
 #End Region
 
 
-    Private Sub Dia9010_顧客検索_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub Dia_顧客検索_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode
             Case Keys.F1            ' 選択
                 btn_選択.PerformClick()
@@ -311,7 +311,7 @@ Public Class Dia_顧客検索
 
     End Sub
 
-    Private Sub Dia9010_顧客検索_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Dia_顧客検索_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' DBへの接続文字列が未設定ならば表示させない
         If m_Local.strConnectionString = "" Then
             MsgBox("ConnectionStringが設定されていません")
